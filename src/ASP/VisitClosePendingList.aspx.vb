@@ -11,6 +11,7 @@ Namespace ASP
     ''' </summary>
     Public Class op_visitclosependinglist_aspx
         Inherits Global.OP_VisitClosePendingList
+        Implements System.Web.SessionState.IRequiresSessionState
 
         ''' <summary>
         ''' Shared by every instance of the page; set by the first constructor to run.

@@ -1,0 +1,6 @@
+Namespace Cylaza.Sysatro.CAS.Domain
+    Public Class HospitalDto
+        ''' <summary>Decimal places of the hospital's amounts.</summary>
+        Public Property HospitalDecimal As Integer
+    End Class
+End Namespace
