@@ -20,7 +20,7 @@ dotnet build src/App.vbproj -nologo -v q
 
 # Database: PostgreSQL's own cluster, a fresh "cas" database owned by the role "cas".
 PGVER=$(ls /etc/postgresql | sort -n | tail -1)
-pg_ctlcluster $PGVER main start 2>/dev/null || true
+pg_ctlcluster $PGVER main start >/dev/null 2>&1 || true
 su postgres -c "psql -q -v ON_ERROR_STOP=1" <<'SQL'
 DROP DATABASE IF EXISTS cas WITH (FORCE);
 DO $$ BEGIN
