@@ -7,13 +7,9 @@ ROOT=$PWD
 PORT=${PORT:-8080}
 FCGI_PORT=${FCGI_PORT:-9000}
 RUN=$ROOT/.run
-export DEBIAN_FRONTEND=noninteractive
-
-missing=""
-for p in mono-devel mono-fastcgi-server4 nginx postgresql; do
-    dpkg -s $p >/dev/null 2>&1 || missing="$missing $p"
-done
-if [ -n "$missing" ]; then apt-get update -qq && apt-get install -y -qq $missing >/dev/null; fi
+PACKAGES="mono-devel mono-fastcgi-server4 nginx postgresql"
+dpkg -s $PACKAGES >/dev/null 2>&1 ||
+    { apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $PACKAGES >/dev/null; }
 
 [ -d src/node_modules ] || (cd src && npm install --no-audit --no-fund --silent)
 dotnet build src/App.vbproj -nologo -v q

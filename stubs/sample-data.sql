@@ -30,6 +30,7 @@ INSERT INTO op_visit (vsc_slno, us_code, vsc_closed) VALUES
     ('V0004', 'U002', 'N'),
     ('V0005', 'U001', 'N'),
     ('V0006', 'U001', 'Y'),
+    ('V0007', 'U001', 'N'),
     ('V0101', 'U003', 'N');
 
 INSERT INTO op_visit_detail (vsd_slno, vsc_slno, vsc_mhcode, pt_no, do_code, vsd_date,
@@ -41,6 +42,7 @@ INSERT INTO op_visit_detail (vsd_slno, vsc_slno, vsc_mhcode, pt_no, do_code, vsd
      'R02', 'Patient left before consultation', 'U002', current_date - 1 + time '17:00'),
     ('VD0005', 'V0005', 'H01', 'PT00000104', 'D01', current_date - 3 + time '08:40', NULL, NULL, NULL, NULL),
     ('VD0006', 'V0006', 'H01', 'PT00000102', 'D01', current_date + time '08:00', NULL, NULL, NULL, NULL),
+    ('VD0007', 'V0007', 'H01', 'PT00000104', 'D02', current_date + time '12:15', NULL, NULL, NULL, NULL),
     ('VD0101', 'V0101', 'H02', 'PT00000105', 'D01', current_date + time '09:00', NULL, NULL, NULL, NULL);
 
 -- rpc_slno set: collected (a receipt); NULL: not yet collected.

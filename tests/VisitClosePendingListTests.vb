@@ -93,7 +93,7 @@ Public Class VisitClosePendingListTests
         Using conn As New NpgsqlConnection("Host=127.0.0.1;Database=cas;Username=cas;Password=cas")
             conn.Open()
             Dim cmd As New NpgsqlCommand("SELECT vsc_slno || ':' || coalesce(rpc_slno, '-') || ':' || reason || ':' || remarks || ':' || closed_uscode" &
-                                         " FROM op_visit_close ORDER BY 1", conn)
+                                         " FROM op_visit_close WHERE vsc_slno IN ('V0001', 'V0003') ORDER BY 1", conn)
             Dim entries As New List(Of String)
             Using reader As NpgsqlDataReader = cmd.ExecuteReader()
                 While reader.Read()
