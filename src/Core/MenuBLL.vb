@@ -6,7 +6,7 @@ Namespace Cylaza.Sysatro.CAS.Core
         Public Function GetUserMenuData(ByVal hoCode As String, ByVal userCode As String, ByVal userName As String,
                                         ByVal moduleCode As String, ByVal menuType As String, ByVal parentMenu As String) As DataTable
             Return DataAccess.GetTable(
-                "SELECT menu.cmenu_uniqueid, menu.cmenu_name FROM menu JOIN user_menu ON user_menu.cmenu_uniqueid = menu.cmenu_uniqueid" &
+                "SELECT menu.cmenu_uniqueid FROM menu JOIN user_menu ON user_menu.cmenu_uniqueid = menu.cmenu_uniqueid" &
                 " WHERE user_menu.ho_code = @p0 AND user_menu.us_code = @p1 AND menu.cmenu_module = @p2 AND menu.cmenu_type = @p3",
                 hoCode, userCode, moduleCode, menuType)
         End Function
