@@ -47,20 +47,30 @@ Partial Class OP_VisitClosePendingList
 
         If Me.txtFrom.Text.Trim.Length > 0 Then
             If _GenFun.ConvertToDate(Me.txtFrom.Text.Trim, _FDate, "dd/MM/yyyy") = False Then
-                Throw New Exception("Error in From Date Format !")
+                _GenFun.RunScript(Me, "ShowError('Warning','Error in From Date Format !')", False)
+                Me.txtFrom.Focus()
+                RunScript("dateload();")
+                Exit Sub
             End If
         Else
             _GenFun.RunScript(Me, "ShowError('Warning','Must Enter From Date ')", False)
             Me.txtFrom.Focus()
+            RunScript("dateload();")
+            Exit Sub
         End If
 
         If Me.txtTo.Text.Trim.Length > 0 Then
             If _GenFun.ConvertToDate(Me.txtTo.Text.Trim, _TDate, "dd/MM/yyyy") = False Then
-                Throw New Exception("Error in To Date Format !")
+                _GenFun.RunScript(Me, "ShowError('Warning','Error in To Date Format !')", False)
+                Me.txtTo.Focus()
+                RunScript("dateload();")
+                Exit Sub
             End If
         Else
             _GenFun.RunScript(Me, "ShowError('Warning','Must Enter To Date ')", False)
             Me.txtTo.Focus()
+            RunScript("dateload();")
+            Exit Sub
         End If
 
         If _FDate > _TDate Then
@@ -156,6 +166,7 @@ Partial Class OP_VisitClosePendingList
                                             " , Exception: " & ex.Message _
                                             & " Exception Path : " & Web.HttpContext.Current.Request.RawUrl(), ex, "", "")
             dtVisihist.Dispose()
+            _GNF.RunScript(Me, "ShowError('Error','The visits could not be loaded')", False)
         End Try
     End Sub
 
@@ -324,7 +335,8 @@ Partial Class OP_VisitClosePendingList
 
     Protected Sub btnadvsav_ServerClick(sender As Object, e As EventArgs) Handles btnadvsav.ServerClick
         Try
-            If SaveVisitCloseEntry() Then
+            LoadRights()
+            If btSave.Visible AndAlso SaveVisitCloseEntry() Then
                 RunScript("dateload();")
                 SearchVisit()
                 RunScript("ShowError('Info','Data saved successfully')")

@@ -68,14 +68,22 @@ Public Class VisitClosePendingListTests
     End Sub
 
     <Test>
-    Public Sub Search_MissingFromDate_Warns()
+    Public Sub Search_MissingOrWrongFromDate_Warns()
         Dim s As Site = Site.SignIn("U001")
         s.Show("", Site.Today)
         StringAssert.Contains("ShowError('Warning','Must Enter From Date ')", s.LastHtml)
+        s.Show("31/02/2026", Site.Today)
+        StringAssert.Contains("ShowError('Warning','Error in From Date Format !')", s.LastHtml)
     End Sub
 
     <Test>
     Public Sub Save_ClosesTickedVisitsWithOneEntryPerReceipt()
+        Dim withoutRight As Site = Site.SignIn("U002")
+        Dim row2 As String = withoutRight.RowOf("V0002")
+        withoutRight.PostBack(New NameValueCollection From {{"__EVENTTARGET", "btnadvsav"}, {row2 & "$chkclose", "on"},
+                                                            {row2 & "$drp_reason", "R01"}, {row2 & "$txtremarks", "Closed without the right"}})
+        StringAssert.Contains("ShowError('Info','Data cannot be saved')", withoutRight.LastHtml)
+
         Dim s As Site = Site.SignIn("U001")
         Dim values As New NameValueCollection From {{"__EVENTTARGET", "btnadvsav"}}
         For Each visit As String In {"V0001", "V0003"}
