@@ -271,7 +271,6 @@ Namespace ASP
 
         Public Sub __DataBind__control10(ByVal sender As Object, ByVal e As EventArgs)
             Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
-            Dim item As RepeaterItem = CType(target.BindingContainer, RepeaterItem)
             ' An empty PtPhoto falls back to the placeholder image. Otherwise Photo and PtPhoto
             ' are joined with nothing between them, so any path separator must already be part of
             ' one of them, e.g. "p/" and "7.jpg" give "p/7.jpg".
@@ -291,7 +290,6 @@ Namespace ASP
 
         Public Sub __DataBinding__control11(ByVal sender As Object, ByVal e As EventArgs)
             Dim target As Label = CType(sender, Label)
-            Dim item As RepeaterItem = CType(target.BindingContainer, RepeaterItem)
             ' Dots are removed from SAC_ALIAS before ". " is appended, so "Mr." and "Mr" both
             ' become "Mr. " ahead of the name; an empty alias leaves the text starting with ". ".
             target.Text = HttpUtility.HtmlEncode(Convert.ToString(Me.Eval("SAC_ALIAS").ToString().Replace(".", "") & ". " & Me.Eval("PTC_PTNAME"), CultureInfo.CurrentCulture))
@@ -392,7 +390,6 @@ Namespace ASP
 
         Public Sub __DataBinding__control17(ByVal sender As Object, ByVal e As EventArgs)
             Dim target As HtmlInputHidden = CType(sender, HtmlInputHidden)
-            Dim item As RepeaterItem = CType(target.BindingContainer, RepeaterItem)
             ' The serial number is both the posted value and a data-vscslno attribute. Inside the
             ' repeater the control's id gets a per-row prefix, so client script can read the value
             ' from the attribute without knowing that id.
@@ -413,7 +410,6 @@ Namespace ASP
 
         Public Sub __DataBinding__control18(ByVal sender As Object, ByVal e As EventArgs)
             Dim target As HtmlInputHidden = CType(sender, HtmlInputHidden)
-            Dim item As RepeaterItem = CType(target.BindingContainer, RepeaterItem)
             ' Same pattern as vscslno: DO_CODE is posted as the field value and also exposed as
             ' data-docode, next to the docode class.
             target.Value = Convert.ToString(Me.Eval("DO_CODE"), CultureInfo.CurrentCulture)
@@ -459,7 +455,6 @@ Namespace ASP
 
         Public Sub __DataBinding__control21(ByVal sender As Object, ByVal e As EventArgs)
             Dim target As TextBox = CType(sender, TextBox)
-            Dim item As RepeaterItem = CType(target.BindingContainer, RepeaterItem)
             ' Prefilled with the stored vsc_authremarks; Convert.ToString turns DBNull into an
             ' empty string.
             target.Text = Convert.ToString(Me.Eval("vsc_authremarks"), CultureInfo.CurrentCulture)
@@ -727,7 +722,7 @@ Namespace ASP
         End Sub
 
         Private Sub __Render__control1(ByVal __w As HtmlTextWriter, ByVal parameterContainer As Control)
-            ' Three resource slices and two dynamic parts are written in a fixed order: the
+            ' Two resource slices and the dynamic parts are written in a fixed order: the
             ' resource run from 9983 for 19353 ends at 29336, exactly where the next run starts,
             ' so the session value sits between two adjoining slices.
             Me.WriteUTF8ResourceString(__w, 9983, 19353, True)
