@@ -390,7 +390,7 @@ Partial Class OP_VisitClosePendingList
                         _OPVisitCloseDto.DOCODE = docode.Value
                         _OPVisitCloseDto.VSCSLNOUNIQ = viscd.Value
                         _OPVisitCloseDto.OPCSLNOCASH = "0000000000"
-                        _OPVisitCloseDto.OPCSLNOCEDIT = "0000000000"
+                        _OPVisitCloseDto.OPCSLNOCREDIT = "0000000000"
                         _OPVisitCloseDto.CLOSEDUSCODE = Session("UserCode")
                         _OPVisitCloseDto.CLOSEDDATE = DateTime.Now.ToString("dd/MM/yyyy hh:mm:ss tt")
                         _OPVisitCloseDto.VISITDTLSLNO = _OpvisitCloseBLL.GetVisitDetails(viscd.Value)
@@ -410,7 +410,7 @@ Partial Class OP_VisitClosePendingList
                     _OPVisitCloseDto.DOCODE = docode.Value
                     _OPVisitCloseDto.VSCSLNOUNIQ = viscd.Value
                     _OPVisitCloseDto.OPCSLNOCASH = "0000000000"
-                    _OPVisitCloseDto.OPCSLNOCEDIT = "0000000000"
+                    _OPVisitCloseDto.OPCSLNOCREDIT = "0000000000"
                     _OPVisitCloseDto.CLOSEDUSCODE = Session("UserCode")
                     _OPVisitCloseDto.CLOSEDDATE = DateTime.Now.ToString("dd/MM/yyyy hh:mm:ss tt")
                     _OPVisitCloseDto.VISITDTLSLNO = _OpvisitCloseBLL.GetVisitDetails(viscd.Value)

@@ -75,7 +75,7 @@ Namespace Cylaza.Sysatro.CAS.Core
                             " opcslno_cash, opcslno_credit, reason, remarks, closed_uscode, closed_date, ip, bill_status)" &
                             " VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11, @p12, @p13, @p14, @p15)",
                             entry.VSCSLNOUNIQ, entry.VISITDTLSLNO, entry.MHCODE, entry.DOCODE, entry.PAT_id, entry.RPCCNT,
-                            entry.RPCCODE, entry.RPCSLNO, entry.OPCSLNOCASH, entry.OPCSLNOCEDIT, entry.REASON, entry.REMARKS,
+                            entry.RPCCODE, entry.RPCSLNO, entry.OPCSLNOCASH, entry.OPCSLNOCREDIT, entry.REASON, entry.REMARKS,
                             entry.CLOSEDUSCODE, DateTime.ParseExact(entry.CLOSEDDATE, "dd/MM/yyyy hh:mm:ss tt", CultureInfo.CurrentCulture),
                             entry.IP, entry.BillStatus).ExecuteNonQuery()
                         DataAccess.CreateCommand(conn, "UPDATE op_visit SET vsc_closed = 'Y' WHERE vsc_slno = @p0", entry.VSCSLNOUNIQ).ExecuteNonQuery()

@@ -9,7 +9,7 @@ Namespace Cylaza.Sysatro.CAS.Domain
         Public Property DOCODE As String
         Public Property VSCSLNOUNIQ As String
         Public Property OPCSLNOCASH As String
-        Public Property OPCSLNOCEDIT As String
+        Public Property OPCSLNOCREDIT As String
         Public Property CLOSEDUSCODE As String
         Public Property CLOSEDDATE As String
         Public Property VISITDTLSLNO As String
