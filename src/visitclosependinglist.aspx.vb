@@ -358,7 +358,7 @@ Partial Class OP_VisitClosePendingList
         RunScript("dateload();")
         Dim lstEntity As New List(Of OPVisitCloseDto)
         Dim _OpvisitCloseBLL As New OPVisitCloseBLL
-        Dim _dtrecieptcount As New DataTable
+        Dim _dtreceipts As New DataTable
         For i As Integer = 0 To rptvisit.Items.Count - 1
             Dim chksel As String = DirectCast(rptvisit.Items(i).FindControl("chkclose"), CheckBox).Checked
             Dim remarks As TextBox
@@ -374,16 +374,16 @@ Partial Class OP_VisitClosePendingList
                 viscd = DirectCast(rptvisit.Items(i).FindControl("vscslno"), HtmlControls.HtmlInputHidden)
                 lblptno = DirectCast(rptvisit.Items(i).FindControl("lblptno"), Label)
 
-                _dtrecieptcount = _OpvisitCloseBLL.GetRecieptDetails(viscd.Value)
+                _dtreceipts = _OpvisitCloseBLL.GetRecieptDetails(viscd.Value)
 
-                If _dtrecieptcount.Rows.Count > 0 Then
+                If _dtreceipts.Rows.Count > 0 Then
 
-                    For k As Integer = 0 To _dtrecieptcount.Rows.Count - 1
+                    For k As Integer = 0 To _dtreceipts.Rows.Count - 1
                         Dim _OPVisitCloseDto As New OPVisitCloseDto
 
-                        _OPVisitCloseDto.RPCCNT = _dtrecieptcount.Rows(k)("RPC_CNT").ToString
-                        _OPVisitCloseDto.RPCCODE = _dtrecieptcount.Rows(k)("RPC_CODE").ToString
-                        _OPVisitCloseDto.RPCSLNO = _dtrecieptcount.Rows(k)("RPC_SLNO").ToString
+                        _OPVisitCloseDto.RPCCNT = _dtreceipts.Rows(k)("RPC_CNT").ToString
+                        _OPVisitCloseDto.RPCCODE = _dtreceipts.Rows(k)("RPC_CODE").ToString
+                        _OPVisitCloseDto.RPCSLNO = _dtreceipts.Rows(k)("RPC_SLNO").ToString
 
                         _OPVisitCloseDto.MHCODE = mhcode
                         _OPVisitCloseDto.REMARKS = remarks.Text
