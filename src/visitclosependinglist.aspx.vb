@@ -35,7 +35,7 @@ Partial Class OP_VisitClosePendingList
         Dim dtRights As New DataTable
         dtRights = objMenuBLL.GetUserMenuData(Session("HoCode"), Session("UserCode"), Session("UserName"), "OP", "S", "")
         ViewState("Rights") = dtRights
-        If CType(Me.ViewState("Rights"), DataTable).Select("CMENU_UNIQUEID='ALLOW_VISIT_CLOSE'").Count > 0 Then
+        If dtRights.Select("CMENU_UNIQUEID='ALLOW_VISIT_CLOSE'").Count > 0 Then
             btSave.Visible = True
         Else
             btSave.Visible = False
@@ -85,10 +85,8 @@ Partial Class OP_VisitClosePendingList
         End If
     End Sub
     Private Sub SearchVisit()
-        Dim _GNF As New GenFunction
         Dim _HospitalSettingsBLL As New SettingsBLL
         Dim _HspSetting As New HospitalSettingsDto
-        Dim _Criteria As New Criteria
         Dim strFDate As String = ""
         Dim strTDate As String = ""
         Dim strCriteria As String = ""
@@ -100,34 +98,33 @@ Partial Class OP_VisitClosePendingList
         Try
 
             'from date in the format '01/01/2013 00:00:00' & to date as '01/01/2014 23:59:59'
-            If txtFrom.Text.ToString() = "" Then
+            If txtFrom.Text = "" Then
                 strFDate = Date.Now.ToString("dd/MM/yyyy") + " 00:00:00"
             Else
-                strFDate = txtFrom.Text.ToString() + " 00:00:00"
+                strFDate = txtFrom.Text + " 00:00:00"
             End If
-            If txtTo.Text.ToString() = "" Then
+            If txtTo.Text = "" Then
                 strTDate = Date.Now.ToString("dd/MM/yyyy") + " 23:59:59"
             Else
-                strTDate = txtTo.Text.ToString() + " 23:59:59"
+                strTDate = txtTo.Text + " 23:59:59"
             End If
             ' load Visit Parameters
             _HspSetting = _HospitalSettingsBLL.GetHospitalSettings
-            _Criteria.Clear()
             strCriteria = " VISITKEY.vsc_mhcode ='" & IIf(Session("HoCode") <> Nothing, Session("HoCode"), "") & "'"
-            If strFDate.ToString.Trim.Length > 0 And strTDate.ToString.Trim.Length > 0 Then
-                strCriteria = strCriteria & "and TRUNC (VISITKEY.VSD_DATE) BETWEEN TO_DATE ('" & strFDate.ToString.Replace("'", "''") & "',  'dd-MM-yyyy hh24:mi:ss') " & " And TO_DATE ('" & strTDate.ToString.Replace("'", "''") & "',  'dd-MM-yyyy hh24:mi:ss')  "
+            If strFDate.Trim.Length > 0 And strTDate.Trim.Length > 0 Then
+                strCriteria = strCriteria & "and TRUNC (VISITKEY.VSD_DATE) BETWEEN TO_DATE ('" & strFDate.Replace("'", "''") & "',  'dd-MM-yyyy hh24:mi:ss') " & " And TO_DATE ('" & strTDate.Replace("'", "''") & "',  'dd-MM-yyyy hh24:mi:ss')  "
             End If
             'check for patient id values 
             Dim strPatid As String = txtPtNo.Text.Trim
             Dim _objPat As New PatientBLL
-            If strPatid.ToString.Trim.Length > 0 And strPatid.ToString <> "0" Then
+            If strPatid.Trim.Length > 0 And strPatid <> "0" Then
                 txtPtNo.Text = _objPat.PatientNumberConvert(strPatid.Trim)
                 RunScript("$('#txtPtNo').val('" & HttpUtility.JavaScriptStringEncode(txtPtNo.Text) & "')")
                 strCriteria = strCriteria & " and VISITKEY.PT_NO Like ('%" & strPatid.Replace("'", "''") & "%')  "
             End If
 
             Dim _userCode As String = hidUserCode.Value.Trim()
-            If _userCode.ToString.Trim.Length > 0 Then
+            If _userCode.Trim.Length > 0 Then
                 strCriteria = strCriteria & "and visitmast.us_code Like('%" & _userCode.Replace("'", "''") & "%') "
             End If
 
@@ -147,7 +144,7 @@ Partial Class OP_VisitClosePendingList
                 rptvisit.DataSource = dtVisihist
                 rptvisit.DataBind()
                 emty_data.Visible = True
-                _GNF.RunScript(Me, "ShowError('Warning','No details found in given criteria');", False)
+                _GenFun.RunScript(Me, "ShowError('Warning','No details found in given criteria');", False)
                 txtPtNo.Focus()
                 RunScript("dateload();")
             Else
@@ -166,7 +163,7 @@ Partial Class OP_VisitClosePendingList
                                             " , Exception: " & ex.Message _
                                             & " Exception Path : " & Web.HttpContext.Current.Request.RawUrl(), ex, "", "")
             dtVisihist.Dispose()
-            _GNF.RunScript(Me, "ShowError('Error','The visits could not be loaded')", False)
+            _GenFun.RunScript(Me, "ShowError('Error','The visits could not be loaded')", False)
         End Try
     End Sub
 
@@ -174,10 +171,8 @@ Partial Class OP_VisitClosePendingList
     Private Sub find_reason()
         For i As Integer = 0 To rptvisit.Items.Count - 1
             Dim _VisitBLL As New VisitBLL
-            Dim _GNF As New GenFunction
             Dim _DrpdwnControl As DropDownList
             Dim dt As New DataTable
-            Dim _listItem As New ListItem("", "")
             dt = _VisitBLL.GetClosingReason("")
 
             If dt.Rows.Count > 0 Then
@@ -189,7 +184,7 @@ Partial Class OP_VisitClosePendingList
                 _DrpdwnControl.Items.Insert(0, New ListItem("--select--", "empty"))
                 _DrpdwnControl.SelectedIndex = 0
             Else
-                _GNF.RunScript(Me, "ShowError('Warning','Closing Reasons empty');", False)
+                _GenFun.RunScript(Me, "ShowError('Warning','Closing Reasons empty');", False)
             End If
 
         Next
@@ -360,14 +355,14 @@ Partial Class OP_VisitClosePendingList
         Dim _OpvisitCloseBLL As New OPVisitCloseBLL
         Dim _dtreceipts As New DataTable
         For i As Integer = 0 To rptvisit.Items.Count - 1
-            Dim chksel As String = DirectCast(rptvisit.Items(i).FindControl("chkclose"), CheckBox).Checked
+            Dim chksel As Boolean = DirectCast(rptvisit.Items(i).FindControl("chkclose"), CheckBox).Checked
             Dim remarks As TextBox
             Dim rsdrpdwn As DropDownList
             Dim docode As HtmlControls.HtmlInputHidden
             Dim viscd As HtmlControls.HtmlInputHidden
             Dim lblptno As Label
 
-            If chksel = "True" Then
+            If chksel Then
                 remarks = DirectCast(rptvisit.Items(i).FindControl("txtremarks"), TextBox)
                 rsdrpdwn = DirectCast(rptvisit.Items(i).FindControl("drp_reason"), DropDownList)
                 docode = DirectCast(rptvisit.Items(i).FindControl("docode"), HtmlControls.HtmlInputHidden)
@@ -433,8 +428,6 @@ Partial Class OP_VisitClosePendingList
     <WebMethod()>
     Public Shared Function GetPendBills(ByVal paramData As Dictionary(Of String, String)) As Dictionary(Of String, String)
         Dim _OPVisitcloseBLL As New OPVisitCloseBLL
-        Dim dtdetails As New DataTable
-        Dim _Vscslno As String = ""
         Dim _HospitalD As New HospitalDto
         Dim _HospitalB As New HospitalBLL
         Dim _Criteria As New Criteria
